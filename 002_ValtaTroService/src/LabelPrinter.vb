@@ -66,8 +66,10 @@ Public Class LabelPrinter
     ''' </summary>
     Private Sub PrintPage(sender As Object, e As PrintPageEventArgs)
         Dim g As Graphics = e.Graphics
-        ' PrintableArea is in hundredths of an inch and is rounded here to whole units.
+        ' PrintableArea is in hundredths of an inch and is rounded here to whole units. Under Mono
+        ' it is empty, and the page's width stands in.
         Dim maxWidth As Integer = e.PageSettings.PrintableArea.Width
+        If maxWidth = 0 Then maxWidth = e.PageBounds.Width
         Dim x As Integer = e.PageSettings.PrintableArea.X
         Dim y As Integer = e.PageSettings.PrintableArea.Y
         Dim font As New Font("Arial", 7)

@@ -1,17 +1,17 @@
 Imports ValtaTro.Pos
 
 ''' <summary>
-''' Any printer type other than Label, LabelWithCode or Receipt, including unrecognized values,
-''' gets the normal printer.
+''' Kitchen prints like Receipt, Offline like Label and Provisional like LabelWithCode. Any other
+''' printer type, including unrecognized values, gets the normal printer.
 ''' </summary>
 Public Class PrinterFactory
     Public Shared Function Create(config As Config, order As Order) As BasePrinter
         Select Case config.Type
-            Case PrinterType.Label
+            Case PrinterType.Label, PrinterType.Offline
                 Return New LabelPrinter(config, order)
-            Case PrinterType.LabelWithCode
+            Case PrinterType.LabelWithCode, PrinterType.Provisional
                 Return New LabelPrinterWithCode(config, order)
-            Case PrinterType.Receipt
+            Case PrinterType.Receipt, PrinterType.Kitchen
                 Return New ReceiptPrinter(config, order)
             Case Else
                 Return New NormalPrinter(config, order)

@@ -1,0 +1,34 @@
+#!/usr/bin/env bash
+# Sets this machine up for ValtaTro: Mono, Xvfb and CUPS from Debian's packages, and three CUPS
+# queues that stand in for the restaurant's printers, each writing its jobs to a file in
+# /var/spool/valtatro (CUPS keeps every job's data in /var/spool/cups/d* as well):
+#   ValtaTro_Receipt  raw queue, for ESC/POS receipts (Kitchen, Receipt)
+#   ValtaTro_Label    DYMO label driver with its label paper sizes (Label, LabelWithCode, ...)
+#   ValtaTro_Normal   PostScript queue for normal tickets
+set -e
+need=()
+command -v mono >/dev/null || need+=(mono-complete)
+command -v mono-service >/dev/null || need+=(mono-complete)
+command -v cupsd >/dev/null || need+=(cups cups-client cups-bsd)
+command -v xvfb-run >/dev/null || need+=(xvfb xauth)
+command -v openssl >/dev/null || need+=(openssl)
+command -v gs >/dev/null || need+=(ghostscript)
+if [ ${#need[@]} -gt 0 ]; then
+  apt-get update -qq
+  DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${need[@]}" >/dev/null
+fi
+
+grep -q '^FileDevice Yes' /etc/cups/cups-files.conf || echo 'FileDevice Yes' >> /etc/cups/cups-files.conf
+grep -q '^PreserveJobFiles Yes' /etc/cups/cupsd.conf || echo 'PreserveJobFiles Yes' >> /etc/cups/cupsd.conf
+if pgrep -x cupsd >/dev/null; then pkill -x cupsd; sleep 1; fi
+/usr/sbin/cupsd
+for i in $(seq 1 30); do lpstat -r 2>/dev/null | grep -q 'is running' && break; sleep 1; done
+
+mkdir -p /var/spool/valtatro && chmod 777 /var/spool/valtatro
+add_queue() {
+  lpstat -p "$1" >/dev/null 2>&1 || lpadmin -p "$1" -E -v "file:///var/spool/valtatro/$1.out" -m "$2"
+}
+add_queue ValtaTro_Receipt raw
+add_queue ValtaTro_Label drv:///sample.drv/dymo.ppd
+add_queue ValtaTro_Normal drv:///sample.drv/generic.ppd
+lpstat -v
