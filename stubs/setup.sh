@@ -5,6 +5,8 @@
 #   ValtaTro_Receipt  raw queue, for ESC/POS receipts (Kitchen, Receipt)
 #   ValtaTro_Label    DYMO label driver with its label paper sizes (Label, LabelWithCode, ...)
 #   ValtaTro_Normal   PostScript queue for normal tickets
+# It also makes the TLS certificate of the API stand-in (stubs/ApiServer) in /etc/valtatro-api:
+# a local CA that this machine and Mono trust, and a certificate for localhost signed by it.
 set -e
 need=()
 command -v mono >/dev/null || need+=(mono-complete)
@@ -32,3 +34,16 @@ add_queue ValtaTro_Receipt raw
 add_queue ValtaTro_Label drv:///sample.drv/dymo.ppd
 add_queue ValtaTro_Normal drv:///sample.drv/generic.ppd
 lpstat -v
+
+cert=/etc/valtatro-api
+if [ ! -f $cert/api.pfx ]; then
+  mkdir -p $cert
+  openssl req -x509 -newkey rsa:2048 -nodes -keyout $cert/ca.key -out $cert/ca.crt -days 3650 -subj "/CN=ValtaTro local CA" 2>/dev/null
+  openssl req -newkey rsa:2048 -nodes -keyout $cert/api.key -out $cert/api.csr -subj "/CN=localhost" 2>/dev/null
+  printf "subjectAltName=DNS:localhost,IP:127.0.0.1\nextendedKeyUsage=serverAuth\n" > $cert/ext.cnf
+  openssl x509 -req -in $cert/api.csr -CA $cert/ca.crt -CAkey $cert/ca.key -CAcreateserial -days 825 -extfile $cert/ext.cnf -out $cert/api.crt 2>/dev/null
+  openssl pkcs12 -export -inkey $cert/api.key -in $cert/api.crt -out $cert/api.pfx -passout pass: -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1
+  cp $cert/ca.crt /usr/local/share/ca-certificates/valtatro-api-ca.crt
+  update-ca-certificates >/dev/null 2>&1
+  cert-sync /etc/ssl/certs/ca-certificates.crt >/dev/null
+fi

@@ -13,6 +13,15 @@ Public Class Order
     Public Property Waiter As String
     Public Property PrintType As String
     Public Property Items As New List(Of OrderItem)
+
+    ''' <summary>
+    ''' The same order with just these items.
+    ''' </summary>
+    Public Function WithItems(items As List(Of OrderItem)) As Order
+        Dim copy As Order = CType(MemberwiseClone(), Order)
+        copy.Items = items
+        Return copy
+    End Function
 End Class
 
 Public Class OrderItem

@@ -30,6 +30,10 @@ Public Module PrintJobs
     Public Function Capture(queue As String, action As Action) As List(Of Byte())
         Dim before As List(Of Integer) = JobIds(queue)
         action()
+        Return NewJobs(queue, before)
+    End Function
+
+    Public Function NewJobs(queue As String, before As List(Of Integer)) As List(Of Byte())
         Return JobIds(queue).Except(before).OrderBy(Function(id) id).
             Select(Function(id) File.ReadAllBytes($"/var/spool/cups/d{id:00000}-001")).ToList()
     End Function
