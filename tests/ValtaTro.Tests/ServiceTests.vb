@@ -1,7 +1,6 @@
 Imports System.Collections
 Imports System.Configuration.Install
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.ServiceProcess
 Imports System.Threading
 Imports Newtonsoft.Json
@@ -14,27 +13,15 @@ Public Class ServiceTests
     Implements IDisposable
 
     Private ReadOnly folder As String = AppDomain.CurrentDomain.BaseDirectory
-    Private ReadOnly port As Integer
-    Private ReadOnly api As Process
-
-    Public Sub New()
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        api = Process.Start(New ProcessStartInfo("mono", $"ApiServer.exe {port} data.json /etc/valtatro-api/api.pfx") With {
-            .WorkingDirectory = folder, .UseShellExecute = False, .RedirectStandardOutput = True})
-        api.StandardOutput.ReadLine()
-    End Sub
+    Private ReadOnly api As New ApiStandIn()
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        api.Kill()
-        api.WaitForExit()
+        api.Dispose()
     End Sub
 
     Private Function Submit(branch As String, order As Order) As Integer
         Using web As New WebClient()
-            Dim reply As String = web.UploadString($"https://localhost:{port}/orders?branchId={branch}", JsonConvert.SerializeObject(order))
+            Dim reply As String = web.UploadString($"https://localhost:{api.Port}/orders?branchId={branch}", JsonConvert.SerializeObject(order))
             Return CInt(Linq.JObject.Parse(reply)("delivered"))
         End Using
     End Function
@@ -45,14 +32,13 @@ Public Class ServiceTests
 
     <Fact>
     Public Sub OrdersReachThePrintersOfTheirChannelAndCollection()
-        Dim settings As New Properties With {
-            .ApiUrl = $"https://localhost:{port}/graphql", .RealtimeUrl = $"wss://localhost:{port}/graphql", .ApiKey = "demo-key",
-            .Printers = New List(Of Config) From {
+        Dim settings As Properties = api.Settings("demo-key")
+        settings.Printers = New List(Of Config) From {
                 Printer(ReceiptQueue, PrinterType.Kitchen, "*", "food"),
                 Printer(NormalQueue, PrinterType.Normal, "ch1", "drink"),
                 Printer(LabelQueue, PrinterType.Label, "ch2", "food"),
                 Printer(ReceiptQueue, PrinterType.Receipt, "*", "drink", active:=False),
-                Printer(LabelQueue, PrinterType.Label, "*", "dessert")}}
+                Printer(LabelQueue, PrinterType.Label, "*", "dessert")}
         settings.Save()
         Dim queues = {ReceiptQueue, NormalQueue, LabelQueue}
         Dim before = queues.ToDictionary(Function(q) q, Function(q) JobIds(q))
