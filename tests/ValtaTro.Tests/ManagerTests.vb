@@ -29,15 +29,23 @@ Public Class ManagerTests
     End Sub
 
     ''' <summary>
-    ''' Acts on the first visible form that is ready, once.
+    ''' Acts on the first visible form that is ready, once. After 30 seconds without one it closes
+    ''' the open dialogs, so that a test fails instead of waiting for ever.
     ''' </summary>
     Private Shared Sub WhenShown(ready As Func(Of Form, Boolean), act As Action(Of Form))
         Dim timer As New Timer With {.Interval = 100}
+        Dim watch As Stopwatch = Stopwatch.StartNew()
         AddHandler timer.Tick, Sub()
-                                   Dim form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso ready(f))
-                                   If form Is Nothing Then Return
-                                   timer.Stop()
-                                   act(form)
+                                   Dim forms = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToList()
+                                   Dim form = forms.FirstOrDefault(ready)
+                                   If form IsNot Nothing Then
+                                       timer.Stop()
+                                       act(form)
+                                   ElseIf watch.Elapsed.TotalSeconds > 30 Then
+                                       Dim dialogs = forms.Where(Function(f) Not TypeOf f Is FrmManager).ToList()
+                                       If dialogs.Count = 0 Then timer.Stop()
+                                       dialogs.ForEach(Sub(f) f.Close())
+                                   End If
                                End Sub
         timer.Start()
     End Sub
