@@ -1,7 +1,7 @@
 #!/usr/bin/env bash
 # Sets this machine up for ValtaTro: Mono, Xvfb and CUPS from Debian's packages, and three CUPS
-# queues that stand in for the restaurant's printers, each writing its jobs to a file in
-# /var/spool/valtatro (CUPS keeps every job's data in /var/spool/cups/d* as well):
+# queues that stand in for the restaurant's printers, with a file in /var/spool/valtatro as their
+# device; CUPS keeps each job's data in /var/spool/cups/d<job>-001 (PreserveJobFiles):
 #   ValtaTro_Receipt  raw queue, for ESC/POS receipts (Kitchen, Receipt)
 #   ValtaTro_Label    DYMO label driver with its label paper sizes (Label, LabelWithCode, ...)
 #   ValtaTro_Normal   PostScript queue for normal tickets
