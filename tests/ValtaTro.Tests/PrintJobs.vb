@@ -24,24 +24,20 @@ Public Module PrintJobs
             Cast(Of Match)().Select(Function(m) CInt(m.Groups(1).Value)).ToList()
     End Function
 
-    ''' <summary>
-    ''' The data of each job that the action sends to the queue, in order.
-    ''' </summary>
-    Public Function Capture(queue As String, action As Action) As List(Of Byte())
-        Dim before As List(Of Integer) = JobIds(queue)
-        action()
-        Return NewJobs(queue, before)
-    End Function
-
     Public Function NewJobs(queue As String, before As List(Of Integer)) As List(Of Byte())
         Return JobIds(queue).Except(before).OrderBy(Function(id) id).
             Select(Function(id) File.ReadAllBytes($"/var/spool/cups/d{id:00000}-001")).ToList()
     End Function
 
+    ''' <summary>
+    ''' The data of each job that the order's printing sends to the queue, in order.
+    ''' </summary>
     Public Function Print(queue As String, type As PrinterType, order As Order, Optional configure As Action(Of Config) = Nothing) As List(Of Byte())
         Dim config As New Config With {.Printer = queue, .Type = type, .Active = True, .ChannelId = "*"}
         If configure IsNot Nothing Then configure(config)
-        Return Capture(queue, Sub() PrinterFactory.Create(config, order).Print())
+        Dim before As List(Of Integer) = JobIds(queue)
+        PrinterFactory.Create(config, order).Print()
+        Return NewJobs(queue, before)
     End Function
 
     ''' <summary>
