@@ -33,6 +33,8 @@ add_queue() {
 add_queue ValtaTro_Receipt raw
 add_queue ValtaTro_Label drv:///sample.drv/dymo.ppd
 add_queue ValtaTro_Normal drv:///sample.drv/generic.ppd
+# Mono shares a default printer's cached paper sizes with other printers; a raw default is never cached.
+lpadmin -d ValtaTro_Receipt
 lpstat -v
 
 cert=/etc/valtatro-api

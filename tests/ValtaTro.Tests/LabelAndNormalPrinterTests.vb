@@ -28,20 +28,9 @@ Public Class LabelAndNormalPrinterTests
         Assert.Matches("1 Цай +1x", PostScriptText(jobs(2)))
     End Sub
 
-    ''' <summary>
-    ''' Mono keeps the paper sizes of the first printer that a process asks for, so this label is
-    ''' printed in an AppDomain of its own.
-    ''' </summary>
-    Private Shared Sub PrintLargeAddressLabel()
-        AppDomain.CurrentDomain.SetData("job", PrintJobs.Print(LabelQueue, PrinterType.Offline, SampleOrder(), Sub(c) c.PaperSize = "Large Address").Single())
-    End Sub
-
     <Fact>
     Public Sub LabelOnThePaperSizeOfTheSettings()
-        Dim domain As AppDomain = AppDomain.CreateDomain("label", Nothing, AppDomain.CurrentDomain.SetupInformation)
-        domain.DoCallBack(AddressOf PrintLargeAddressLabel)
-        Dim job = CType(domain.GetData("job"), Byte())
-        AppDomain.Unload(domain)
+        Dim job = PrintJobs.Print(LabelQueue, PrinterType.Offline, SampleOrder(), Sub(c) c.PaperSize = "Large Address").Single()
 
         Assert.Contains("%%DocumentMedia: 35x89mm", System.Text.Encoding.ASCII.GetString(job))
         Dim text As String = PostScriptText(job)

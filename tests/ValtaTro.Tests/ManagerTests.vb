@@ -1,4 +1,3 @@
-Imports System.Drawing.Printing
 Imports System.IO
 Imports System.Reflection
 Imports ValtaTro.Manager
@@ -133,8 +132,9 @@ Public Class ManagerTests
         Dim paperMessage As String = Nothing, paperSizes As New List(Of String)
         WhenShown(AddressOf Loaded, Sub(f)
                                         Dim dialog = CType(f, FrmPrinter)
-                                        dialog.PrinterList.SelectedItem = LabelQueue
+                                        dialog.PrinterList.SelectedItem = NormalQueue
                                         dialog.PrinterTypes.SelectedItem = PrinterType.Offline
+                                        dialog.PrinterList.SelectedItem = LabelQueue
                                         dialog.CollectionList.SelectedIndex = 1
                                         dialog.ChannelList.SelectedIndex = 1
                                         paperSizes.AddRange(dialog.PaperSizeList.Items.Cast(Of String)())
@@ -144,8 +144,8 @@ Public Class ManagerTests
                                     End Sub)
         manager.BtnAddPrinter.PerformClick()
 
-        Dim expected As New PrinterSettings With {.PrinterName = LabelQueue}
-        Assert.Equal(expected.PaperSizes.Cast(Of PaperSize)().Select(Function(size) size.PaperName), paperSizes)
+        Assert.Contains("Large Address", paperSizes)
+        Assert.DoesNotContain("US Letter", paperSizes)
         Assert.Equal("Хэвлэх хуудасны хэмжээг сонгоно уу", paperMessage)
         Dim saved As Config = Properties.Load().Printers.Single()
         Assert.Equal((PrinterType.Offline, paperSizes(1), "ch1", "drink"), (saved.Type, saved.PaperSize, saved.ChannelId, saved.CollectionId))

@@ -26,8 +26,8 @@ Public Class ServiceTests
         End Using
     End Function
 
-    Private Shared Function Printer(queue As String, type As PrinterType, channel As String, collection As String, Optional active As Boolean = True) As Config
-        Return New Config With {.Id = Guid.NewGuid().ToString(), .Printer = queue, .Type = type, .ChannelId = channel, .CollectionId = collection, .Active = active}
+    Private Shared Function Printer(queue As String, type As PrinterType, channel As String, collection As String, Optional active As Boolean = True, Optional paperSize As String = Nothing) As Config
+        Return New Config With {.Id = Guid.NewGuid().ToString(), .Printer = queue, .Type = type, .ChannelId = channel, .CollectionId = collection, .Active = active, .PaperSize = paperSize}
     End Function
 
     <Fact>
@@ -36,6 +36,7 @@ Public Class ServiceTests
         settings.Printers = New List(Of Config) From {
                 Printer(ReceiptQueue, PrinterType.Kitchen, "*", "food"),
                 Printer(NormalQueue, PrinterType.Normal, "ch1", "drink"),
+                Printer(LabelQueue, PrinterType.Provisional, "ch1", "drink", paperSize:="Large Address"),
                 Printer(LabelQueue, PrinterType.Label, "ch2", "food"),
                 Printer(ReceiptQueue, PrinterType.Receipt, "*", "drink", active:=False),
                 Printer(LabelQueue, PrinterType.Label, "*", "dessert")}
@@ -56,7 +57,7 @@ Public Class ServiceTests
             Assert.Equal(0, Submit("branch-2", SampleOrder()))
 
             For attempt As Integer = 1 To 30
-                If JobIds(ReceiptQueue).Except(before(ReceiptQueue)).Any() AndAlso JobIds(NormalQueue).Except(before(NormalQueue)).Any() Then Exit For
+                If queues.All(Function(q) JobIds(q).Except(before(q)).Any()) Then Exit For
                 Thread.Sleep(500)
             Next
             Thread.Sleep(2000)
@@ -66,7 +67,10 @@ Public Class ServiceTests
             Dim ticket = PostScriptText(NewJobs(NormalQueue, before(NormalQueue)).Single())
             Assert.Contains("Цай", ticket)
             Assert.DoesNotContain("Бууз", ticket)
-            Assert.Empty(NewJobs(LabelQueue, before(LabelQueue)))
+            ' The label prints after the normal ticket, on its own printer's paper.
+            Dim label = NewJobs(LabelQueue, before(LabelQueue)).Single()
+            Assert.Contains("%%DocumentMedia: 35x89mm", System.Text.Encoding.ASCII.GetString(label))
+            Assert.Contains("1x Цай", PostScriptText(label))
         Finally
             Process.Start("kill", $"-TERM {IO.File.ReadAllText(lockFile).Trim()}").WaitForExit()
             For attempt As Integer = 1 To 30
