@@ -358,36 +358,37 @@ Public Class FrmPrinter
     ''' <returns>Task</returns>
     Private Async Function GetCollections() As Task(Of List(Of Category))
         Dim setup As Properties = Properties.Load()
-        Dim graphQlClient As New GraphQLHttpClient(
+        Using graphQlClient As New GraphQLHttpClient(
             setup.ApiUrl,
             New NewtonsoftJsonSerializer()
         )
 
-        graphQlClient.HttpClient.DefaultRequestHeaders.Add(
-            AUTHORIZATION,
-            "YOUR_DEVICE_API_SECRET"
-        )
+            graphQlClient.HttpClient.DefaultRequestHeaders.Add(
+                AUTHORIZATION,
+                "YOUR_DEVICE_API_SECRET"
+            )
 
-        ' The first request is authorised with the device secret only to obtain a token. The
-        ' header is then removed before the token is added, because adding to
-        ' DefaultRequestHeaders appends a second value instead of replacing the first.
-        Dim token As Object = Await graphQlClient.SendMutationAsync(Of GetDeviceToken)(
-            Mutation.GetToken(setup.ApiKey)
-        )
-        ' The result is declared as Object, so this member chain is resolved at run time. A
-        ' missing field throws here, and SetCollections catches it and shows it as a warning.
-        Dim accessToken As String = token.Data.GetDeviceToken.Token
+            ' The first request is authorised with the device secret only to obtain a token. The
+            ' header is then removed before the token is added, because adding to
+            ' DefaultRequestHeaders appends a second value instead of replacing the first.
+            Dim token As Object = Await graphQlClient.SendMutationAsync(Of GetDeviceToken)(
+                Mutation.GetToken(setup.ApiKey)
+            )
+            ' The result is declared as Object, so this member chain is resolved at run time. A
+            ' missing field throws here, and SetCollections catches it and shows it as a warning.
+            Dim accessToken As String = token.Data.GetDeviceToken.Token
 
-        ' Шинээр авсан токен ашиглана
-        graphQlClient.HttpClient.DefaultRequestHeaders.Remove(AUTHORIZATION)
-        graphQlClient.HttpClient.DefaultRequestHeaders.Add(
-            AUTHORIZATION,
-            accessToken
-        )
+            ' Шинээр авсан токен ашиглана
+            graphQlClient.HttpClient.DefaultRequestHeaders.Remove(AUTHORIZATION)
+            graphQlClient.HttpClient.DefaultRequestHeaders.Add(
+                AUTHORIZATION,
+                accessToken
+            )
 
-        Dim response As Object = Await graphQlClient.SendQueryAsync(Of Categories)(Query.GetCategories)
+            Dim response As Object = Await graphQlClient.SendQueryAsync(Of Categories)(Query.GetCategories)
 
-        Return response.Data.GetCategories
+            Return response.Data.GetCategories
+        End Using
     End Function
 
     ''' <summary>
@@ -396,30 +397,31 @@ Public Class FrmPrinter
     ''' <returns>Task</returns>
     Private Async Function GetChannels() As Task(Of List(Of Channel))
         Dim setup As Properties = Properties.Load()
-        Dim graphQlClient As New GraphQLHttpClient(
+        Using graphQlClient As New GraphQLHttpClient(
             setup.ApiUrl,
             New NewtonsoftJsonSerializer()
         )
 
-        graphQlClient.HttpClient.DefaultRequestHeaders.Add(
-            AUTHORIZATION,
-            "YOUR_DEVICE_API_SECRET"
-        )
+            graphQlClient.HttpClient.DefaultRequestHeaders.Add(
+                AUTHORIZATION,
+                "YOUR_DEVICE_API_SECRET"
+            )
 
-        Dim token As Object = Await graphQlClient.SendMutationAsync(Of GetDeviceToken)(
-            Mutation.GetToken(setup.ApiKey)
-        )
-        Dim accessToken As String = token.Data.GetDeviceToken.Token
+            Dim token As Object = Await graphQlClient.SendMutationAsync(Of GetDeviceToken)(
+                Mutation.GetToken(setup.ApiKey)
+            )
+            Dim accessToken As String = token.Data.GetDeviceToken.Token
 
-        ' Шинээр авсан токен ашиглана
-        graphQlClient.HttpClient.DefaultRequestHeaders.Remove(AUTHORIZATION)
-        graphQlClient.HttpClient.DefaultRequestHeaders.Add(
-            AUTHORIZATION,
-            accessToken
-        )
+            ' Шинээр авсан токен ашиглана
+            graphQlClient.HttpClient.DefaultRequestHeaders.Remove(AUTHORIZATION)
+            graphQlClient.HttpClient.DefaultRequestHeaders.Add(
+                AUTHORIZATION,
+                accessToken
+            )
 
-        Dim response As Object = Await graphQlClient.SendQueryAsync(Of Channels)(Query.GetChannels)
+            Dim response As Object = Await graphQlClient.SendQueryAsync(Of Channels)(Query.GetChannels)
 
-        Return response.Data.GetChannels
+            Return response.Data.GetChannels
+        End Using
     End Function
 End Class

@@ -213,22 +213,23 @@ Public Class ServiceManager
     End Sub
 
     Private Shared Function CallInstallUtil(installUtilArguments As String) As String
-        Dim runProc As Process = New Process()
-        ' Uses installutil.exe from the running runtime's directory, so its version matches the
-        ' framework this tool runs on.
-        Dim runTimeDir As String = System.Runtime.InteropServices.RuntimeEnvironment.GetRuntimeDirectory()
-        runProc.StartInfo.FileName = IO.Path.Combine(runTimeDir, "installutil.exe")
-        runProc.StartInfo.Arguments = installUtilArguments
-        runProc.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
-        ' Redirecting output requires UseShellExecute to be False.
-        runProc.StartInfo.RedirectStandardOutput = True
-        runProc.StartInfo.UseShellExecute = False
-        runProc.Start()
-        ' Output is read to the end before WaitForExit; waiting first could block once the pipe
-        ' buffer fills.
-        Dim output As String = runProc.StandardOutput.ReadToEnd()
-        runProc.WaitForExit()
-        Return output
+        Using runProc As Process = New Process()
+            ' Uses installutil.exe from the running runtime's directory, so its version matches the
+            ' framework this tool runs on.
+            Dim runTimeDir As String = System.Runtime.InteropServices.RuntimeEnvironment.GetRuntimeDirectory()
+            runProc.StartInfo.FileName = IO.Path.Combine(runTimeDir, "installutil.exe")
+            runProc.StartInfo.Arguments = installUtilArguments
+            runProc.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
+            ' Redirecting output requires UseShellExecute to be False.
+            runProc.StartInfo.RedirectStandardOutput = True
+            runProc.StartInfo.UseShellExecute = False
+            runProc.Start()
+            ' Output is read to the end before WaitForExit; waiting first could block once the pipe
+            ' buffer fills.
+            Dim output As String = runProc.StandardOutput.ReadToEnd()
+            runProc.WaitForExit()
+            Return output
+        End Using
     End Function
 
     Private Shared Function InstallutilInstallArgs() As String

@@ -50,6 +50,10 @@ Public MustInherit Class BasePrinter
 
         For Each word As String In words
             If line.Length + word.Length + 1 > maxLength Then
+                If line <> String.Empty AndAlso word.Length + 1 > maxLength Then
+                    lines.Add(line.Trim())
+                    line = String.Empty
+                End If
                 ' A word that cannot fit on an empty line is cut into pieces of maxLength
                 ' characters.
                 If line = String.Empty Then

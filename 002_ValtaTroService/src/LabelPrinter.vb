@@ -106,6 +106,7 @@ Public Class LabelPrinter
         y += 5
         ' Stamped with the local time when the page is drawn, not the order time.
         g.DrawString(Now.ToString("yyyy-MM-dd HH:mm"), font, Brushes.Black, x, y)
+        font.Dispose()
 
     End Sub
 
@@ -312,6 +313,7 @@ Public Class LabelPrinterWithCode
         If Me.totalPrints > 1 Then
             g.DrawString($"          {Me.currentPrintNumber}/{Me.totalPrints}", font, Brushes.Black, x, y)
         End If
+        font.Dispose()
 
     End Sub
 

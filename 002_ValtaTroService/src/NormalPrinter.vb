@@ -89,5 +89,6 @@ Public Class NormalPrinter
             End If
 
         Next
+        font.Dispose()
     End Sub
 End Class

@@ -180,7 +180,7 @@ Public Class ReceiptPrinter
         Dim currentLine As String = ""
 
         For Each word As String In words
-            If (currentLine & " " & word).Length <= width Then
+            If currentLine = "" OrElse (currentLine & " " & word).Length <= width Then
                 currentLine &= If(currentLine = "", "", " ") & word
             Else
                 wrappedLines.Add(currentLine)
@@ -350,7 +350,7 @@ Public Class ReceiptPrinter
                             Dim wrappedNameLines = WrapText(Item.Name, columnWidths.nameWidth)
                             For j = 0 To wrappedNameLines.Count - 1
                                 If j = 0 Then
-                                    .Font($"- {Utils.ForPrint(wrappedNameLines(j), columnWidths.nameWidth)} {FormatQuantity(Item.Quantity, columnWidths.qtyWidth)}x {FormatPrice(Item.Price, columnWidths.priceWidth)}", GetFontSize())
+                                    .Font($"- {Utils.ForPrint(wrappedNameLines(j), columnWidths.nameWidth)} {FormatQuantity(1, columnWidths.qtyWidth)}x {FormatPrice(Item.Price, columnWidths.priceWidth)}", GetFontSize())
                                 Else
                                     .Font($"  {Utils.ForPrintWrapped(wrappedNameLines(j), columnWidths.nameWidth)}", GetFontSize())
                                 End If
@@ -359,7 +359,7 @@ Public Class ReceiptPrinter
                             Dim wrappedNameLines = WrapText(Item.Name, columnWidths.nameWidth + columnWidths.priceWidth)
                             For j = 0 To wrappedNameLines.Count - 1
                                 If j = 0 Then
-                                    .Font($"-{Utils.ForPrint(wrappedNameLines(j), columnWidths.nameWidth + columnWidths.priceWidth)}{FormatQuantity(Item.Quantity, columnWidths.qtyWidth)}x", GetFontSize())
+                                    .Font($"-{Utils.ForPrint(wrappedNameLines(j), columnWidths.nameWidth + columnWidths.priceWidth)}{FormatQuantity(1, columnWidths.qtyWidth)}x", GetFontSize())
                                 Else
                                     .Font($"  {Utils.ForPrintWrapped(wrappedNameLines(j), columnWidths.nameWidth + columnWidths.priceWidth)}", GetFontSize())
                                 End If

@@ -52,6 +52,8 @@ End Namespace
 Namespace GraphQL.Client.Http
 
     Public Class GraphQLHttpClient
+        Implements IDisposable
+
         Private ReadOnly endPoint As String
         Private ReadOnly serializer As Serializer.Newtonsoft.NewtonsoftJsonSerializer
 
@@ -60,6 +62,10 @@ Namespace GraphQL.Client.Http
         Public Sub New(endPoint As String, serializer As Serializer.Newtonsoft.NewtonsoftJsonSerializer)
             Me.endPoint = endPoint
             Me.serializer = serializer
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            HttpClient.Dispose()
         End Sub
 
         Public Function SendQueryAsync(Of T)(request As GraphQLRequest) As Task(Of GraphQLResponse(Of T))

@@ -44,6 +44,7 @@ Public Class ReceiptPrinterTests
     Public Sub LongNamesWrapUnderTheNameColumn()
         Dim order = SampleOrder()
         order.Items(0).Name = "Хуушуур шарсан төмстэй"
+        order.Items(1).Name = "Шоколадтайбялуу"
         Dim jobs = PrintJobs.Print(ReceiptQueue, PrinterType.Kitchen, order, Sub(c)
                                                                                  c.PrinterWidth = 58
                                                                                  c.WithPrice = True
@@ -52,15 +53,21 @@ Public Class ReceiptPrinterTests
         Dim text As String = Receipt(jobs.Single())
         Assert.Contains($"- Khuushuur shars   2x {1500D.ToString("#,##0.00").PadLeft(10)}", text)
         Assert.Contains(Chr(0) & "  tomstei" & vbLf, text)
+        ' A first word as wide as the name column stays beside its quantity and price.
+        Assert.Contains($"- Shokoladtaibyal   1x {800D.ToString("#,##0.00").PadLeft(10)}", text)
     End Sub
 
     <Fact>
     Public Sub MultipleModePrintsOneTicketPerUnit()
-        Dim jobs = PrintJobs.Print(ReceiptQueue, PrinterType.Kitchen, SampleOrder(), Sub(c) c.Multiple = True)
+        Dim jobs = PrintJobs.Print(ReceiptQueue, PrinterType.Kitchen, SampleOrder(), Sub(c)
+                                                                                        c.Multiple = True
+                                                                                        c.WithPrice = True
+                                                                                    End Sub)
 
         Assert.Equal(3, jobs.Count)
         Assert.All(jobs, Sub(job) Assert.EndsWith(Cut, Receipt(job)))
-        Assert.Contains("Buuz", Receipt(jobs(1)))
+        ' Each of the two Buuz tickets is for one unit.
+        Assert.All(jobs.Take(2), Sub(job) Assert.Contains($"- {"Buuz".PadRight(25)}   1x {1500D.ToString("#,##0.00").PadLeft(15)}", Receipt(job)))
         Assert.DoesNotContain("Tsai", Receipt(jobs(1)))
         Assert.Contains("Tsai", Receipt(jobs(2)))
     End Sub
