@@ -19,7 +19,7 @@ Public Class ServiceManager
     End Function
 
     ''' <summary>
-    ''' Matches without regard to case, so "qmenuagentsvc" finds ValtaTroAgentSvc. Prints a red notice
+    ''' Matches without regard to case, so "valtatroagentsvc" finds ValtaTroAgentSvc. Prints a red notice
     ''' and returns Nothing when no service matches; callers must check.
     ''' </summary>
     Public Shared Function GetService(name As String) As ServiceController
