@@ -23,8 +23,7 @@ Public Class ServiceManager
     ''' and returns Nothing when no service matches; callers must check.
     ''' </summary>
     Public Shared Function GetService(name As String) As ServiceController
-        Dim services() As ServiceController
-        services = ServiceController.GetServices()
+        Dim services() As ServiceController = ServiceController.GetServices()
 
         For Each service As ServiceController In services
             If service.ServiceName.ToLower() = name.ToLower() Then

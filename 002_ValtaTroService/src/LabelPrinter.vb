@@ -27,9 +27,8 @@ Public Class LabelPrinter
     Protected Overrides Sub PrintMultiple()
         logger.Info("Label printer - Multiple")
         For Each item As OrderItem In order.Items
-            Dim quantity As Integer = item.Quantity
             ' An item with a quantity of 0 or less prints no label.
-            For i As Integer = 1 To quantity
+            For i As Integer = 1 To item.Quantity
                 Dim printItem As OrderItem = New OrderItem() With {
                     .Name = item.Name,
                     .Quantity = 1,
@@ -88,7 +87,7 @@ Public Class LabelPrinter
 
 
         For Each item As OrderItem In items
-            Dim itemText As String = $"{item.Quantity.ToString()}x {item.Name}"
+            Dim itemText As String = $"{item.Quantity}x {item.Name}"
             y = DrawText(itemText, g, font, maxWidth, x, y)
 
             For Each [option] As String In item.Options
@@ -207,9 +206,7 @@ Public Class LabelPrinterWithCode
         currentPrintNumber = 0
 
         For Each item As OrderItem In Me.order.Items
-            Dim quantity As Integer = item.Quantity
-
-            For i As Integer = 1 To quantity
+            For i As Integer = 1 To item.Quantity
                 ' Incremented before Print so the first label reads 1 rather than 0.
                 currentPrintNumber += 1
                 Dim printItem As New OrderItem() With {
@@ -290,7 +287,7 @@ Public Class LabelPrinterWithCode
         End If
 
         For Each item As OrderItem In items
-            Dim itemText As String = $"{item.Quantity.ToString()}x {item.Name}"
+            Dim itemText As String = $"{item.Quantity}x {item.Name}"
             y = DrawText(itemText, g, font, maxWidth, x, y)
 
             For Each [option] As String In item.Options

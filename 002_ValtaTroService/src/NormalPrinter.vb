@@ -25,8 +25,7 @@ Public Class NormalPrinter
     Protected Overrides Sub PrintMultiple()
         logger.Info("Normal printer - Multiple")
         For Each item As OrderItem In order.Items
-            Dim quantity As Integer = item.Quantity
-            For i As Integer = 1 To quantity
+            For i As Integer = 1 To item.Quantity
                 Dim printItem As OrderItem = New OrderItem() With {
                     .Name = item.Name,
                     .Quantity = 1,

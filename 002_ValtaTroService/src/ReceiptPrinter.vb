@@ -87,8 +87,8 @@ Public Class ReceiptPrinter
     End Function
 
     Private Function GetLineHeight() As Byte
-        If config.FontSize = FontSize.Large Then Return CType(30, Byte)
-        Return CType(20, Byte)
+        If config.FontSize = FontSize.Large Then Return 30
+        Return 20
     End Function
 
     Private Sub ApplyFontWidth(ByVal printer As Pos.Printer)

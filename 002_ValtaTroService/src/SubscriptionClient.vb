@@ -37,8 +37,7 @@ Public Class SubscriptionClient
             If String.IsNullOrEmpty(url) Then Return String.Empty
 
             ' The Uri constructor throws if url is not a valid absolute URI.
-            Dim uri As Uri = New Uri(url)
-            Return uri.Host
+            Return New Uri(url).Host
         End Get
     End Property
 
