@@ -1,5 +1,4 @@
 Imports System.Drawing.Printing
-Imports GraphQL
 Imports GraphQL.Client.Http
 Imports GraphQL.Client.Serializer.Newtonsoft
 Imports ValtaTro.Service

@@ -1,4 +1,3 @@
-Imports System.Drawing.Printing
 ''' <summary>
 ''' Settings for one printer. Multiple makes BasePrinter.Print send one job per unit instead of one
 ''' job for the whole order.

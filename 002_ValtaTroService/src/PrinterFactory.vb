@@ -1,5 +1,3 @@
-Imports ValtaTro.Pos
-
 ''' <summary>
 ''' Kitchen prints like Receipt, Offline like Label and Provisional like LabelWithCode. Any other
 ''' printer type, including unrecognized values, gets the normal printer.

@@ -1,12 +1,9 @@
-Imports System.IdentityModel.Tokens.Jwt
 Imports System.Net.Security
 Imports System.Security.Authentication
-Imports System.Security.Claims
 Imports System.Text
 Imports System.Threading
 Imports Newtonsoft.Json
 Imports WebSocketSharp
-Imports WebSocketSharp.Net
 
 ''' <summary>
 ''' Keeps a graphql-ws subscription to onPrintOrder on a background thread and reconnects
