@@ -370,12 +370,12 @@ Public Class FrmPrinter
             ' The first request is authorised with the device secret only to obtain a token. The
             ' header is then removed before the token is added, because adding to
             ' DefaultRequestHeaders appends a second value instead of replacing the first.
-            Dim token As Object = Await graphQlClient.SendMutationAsync(Of GetDeviceToken)(
+            Dim tokenResponse As Object = Await graphQlClient.SendMutationAsync(Of GetDeviceToken)(
                 Mutation.GetToken(setup.ApiKey)
             )
             ' The result is declared as Object, so this member chain is resolved at run time. A
             ' missing field throws here, and SetCollections catches it and shows it as a warning.
-            Dim accessToken As String = token.Data.GetDeviceToken.Token
+            Dim accessToken As String = tokenResponse.Data.GetDeviceToken.Token
 
             ' Шинээр авсан токен ашиглана
             graphQlClient.HttpClient.DefaultRequestHeaders.Remove(AUTHORIZATION)
@@ -406,10 +406,10 @@ Public Class FrmPrinter
                 "YOUR_DEVICE_API_SECRET"
             )
 
-            Dim token As Object = Await graphQlClient.SendMutationAsync(Of GetDeviceToken)(
+            Dim tokenResponse As Object = Await graphQlClient.SendMutationAsync(Of GetDeviceToken)(
                 Mutation.GetToken(setup.ApiKey)
             )
-            Dim accessToken As String = token.Data.GetDeviceToken.Token
+            Dim accessToken As String = tokenResponse.Data.GetDeviceToken.Token
 
             ' Шинээр авсан токен ашиглана
             graphQlClient.HttpClient.DefaultRequestHeaders.Remove(AUTHORIZATION)
