@@ -48,22 +48,22 @@ Public Class NormalPrinter
 
     Private Sub PrintPage(sender As Object, e As PrintPageEventArgs)
         Dim g As Graphics = e.Graphics
-        ' maxLine is the y position in page units, starting 10 from the top. The header steps 20
+        ' y is the position in page units, starting 10 from the top. The header steps 20
         ' and item lines step 15.
-        Dim maxLine As Integer = 10
+        Dim y As Integer = 10
         Dim font As New Font("Arial", 8)
 
         If order.PrintType IsNot Nothing Then
             If order.PrintType.Equals("RETURN_ITEM") Then
-                g.DrawString("БУЦААЛТ", font, Brushes.Black, 5, maxLine)
-                maxLine += 20
+                g.DrawString("БУЦААЛТ", font, Brushes.Black, 5, y)
+                y += 20
             End If
 
         End If
 
         ' Prints the full order.Number, unlike the labels, which shorten it with GetNumber.
-        g.DrawString("Order No:" + order.Number, font, Brushes.Black, 5, maxLine)
-        maxLine += 20
+        g.DrawString("Order No:" + order.Number, font, Brushes.Black, 5, y)
+        y += 20
         Dim num As Integer = 0
         For Each item As OrderItem In items
             num = num + 1
@@ -71,19 +71,19 @@ Public Class NormalPrinter
             ' becomes "1,234.50". Arial is proportional, so the padded columns line up only
             ' roughly.
             Dim line As String = $"{num} {Utils.ForPrintItem(item.Name, 20)} {item.Quantity.ToString().PadLeft(3, " "c)}x {item.Price.ToString("#,##0.00").PadLeft(15, " "c)}"
-            g.DrawString(line, font, Brushes.Black, 5, maxLine)
-            maxLine += 15
+            g.DrawString(line, font, Brushes.Black, 5, y)
+            y += 15
             For Each [option] As String In item.Options
-                g.DrawString(" - " & [option], font, Brushes.Black, 5, maxLine)
-                maxLine += 15
+                g.DrawString(" - " & [option], font, Brushes.Black, 5, y)
+                y += 15
             Next
 
             If Not String.IsNullOrEmpty(item.Comment) Then
                 ' Comments wrap at 50 characters on spaces. Options are drawn unwrapped.
                 Dim lines = GetLines(item.Comment, 50)
                 For Each commentLine As String In lines
-                    g.DrawString(" - " & commentLine, font, Brushes.Black, 5, maxLine)
-                    maxLine += 15
+                    g.DrawString(" - " & commentLine, font, Brushes.Black, 5, y)
+                    y += 15
                 Next
             End If
 
